@@ -29,11 +29,11 @@ Partial Class UCRepositoryAddServer
         Me.Label1 = New System.Windows.Forms.Label()
         Me.txtServerComments = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.btnTestConnection = New UCRepository.DLAlphaButton()
-        Me.btnCancel = New UCRepository.DLAlphaButton()
-        Me.btnSaveAndClose = New UCRepository.DLAlphaButton()
-        Me.DlsqlAuthDialog1 = New UCRepository.DLSQLAuthDialog()
-        Me.DlWindowTitle1 = New UCRepository.DLWindowTitle()
+        Me.btnTestConnection = New Global.UCRepository.DLAlphaButton()
+        Me.btnCancel = New Global.UCRepository.DLAlphaButton()
+        Me.btnSaveAndClose = New Global.UCRepository.DLAlphaButton()
+        Me.DlsqlAuthDialog1 = New Global.UCRepository.DLSQLAuthDialog()
+        Me.DlWindowTitle1 = New Global.UCRepository.DLWindowTitle()
         Me.SuspendLayout()
         '
         'txtServerName
