@@ -101,6 +101,7 @@ Public Class DLSQLAuthDialog
     End Property
 
     Public Sub New()
+        Size = New Size(430, 300)
         cboServerType.Items.AddRange([Enum].GetNames(GetType(SQLLibConnectionSettings.Server_Type_Enum)))
         cboAuthentication.Items.AddRange([Enum].GetNames(GetType(SQLLibConnectionSettings.Authentication_Type_Enum)))
         Dim rows = New Control() {cboServerName, txtPort, cboServerType, cboAuthentication, txtUsername, txtPassword, txtDatabase}
