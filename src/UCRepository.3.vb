@@ -303,7 +303,7 @@ Partial Public Class UCRepository
         ' Using lambda expression to find the first matching index
         Dim ItemID As Integer
         ItemID = Array.FindIndex(ImageTypeNames,
-                                          Function(x) SelectedItem.ImageKey.Contains(x))
+                                          Function(x) SelectedItem.ImageKey.ToLowerInvariant().Contains(x))
 
         If ItemID >= 0 Then
             ReturnStr = ImageTypeNames(ItemID)

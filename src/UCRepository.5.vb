@@ -596,7 +596,7 @@ Partial Public Class UCRepository
 
 
     Private Sub txtSuperSearch_TextChanged(sender As Object, e As EventArgs) Handles txtSuperSearch.TextChanged
-
+        _textbox1Popup()
     End Sub
 
     Private Sub _textbox1Popup()
@@ -686,7 +686,7 @@ Partial Public Class UCRepository
 
 #End Region
 
-    Private Sub DlWindowTitle1_Close_MouseClick(sender As Object, e As EventArgs)
+    Private Sub DlWindowTitle1_Close_MouseClick(sender As Object, e As EventArgs) Handles DlWindowTitle1.Close_MouseClick
 
         RaiseEvent Closed()
 

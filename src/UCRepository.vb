@@ -302,7 +302,7 @@ Partial Public Class UCRepository
     ''' Struct which includes all Databases. User can add new databases and only objects who are already requestetd will be handled
     ''' </summary>
     ''' <remarks></remarks>
-    Private FillDatabaseObjects As List(Of FillDatabaseObjectsStruct)
+    Private FillDatabaseObjects As New List(Of FillDatabaseObjectsStruct)
 
 
 #End Region

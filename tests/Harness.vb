@@ -112,3 +112,19 @@ Public Module Harness
     End Sub
 
 End Module
+
+Public Module Keyboard
+
+    ''' <summary>A key pressed and released on a control, as the keyboard gives it.</summary>
+    Public Sub Press(target As Control, key As Keys)
+        Invoke(target, "OnKeyDown", New KeyEventArgs(key))
+        Invoke(target, "OnKeyUp", New KeyEventArgs(key))
+    End Sub
+
+    ''' <summary>A check box in the tree ticked with the mouse.</summary>
+    Public Sub Check(control As UCRepository.UCRepository, node As TreeNode, value As Boolean)
+        node.Checked = value
+        Invoke(Tree(control), "OnAfterCheck", New TreeViewEventArgs(node, TreeViewAction.ByMouse))
+    End Sub
+
+End Module
