@@ -27,6 +27,7 @@ Public Module Harness
         registry.SetValue("Server_Address", "127.0.0.1")
         registry.SetValue("Authentication_Type", "Authentication_SQL")
         registry.SetValue("Username", "sa")
+        registry.SetValue("Database", "DLRepository")
         registry.SetValue("InstantGroups", "False")
         Dim control As New UCRepository.UCRepository(Logger, New DLRegistry) With {.TreeShowGroups = True, .ShowAllEntry = True, .ShowUnassignedEntry = True, .showLowerStats = True}
         If configure IsNot Nothing Then configure(control)
@@ -69,7 +70,7 @@ Public Module Harness
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       Dim button = box.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = answer)
+                                       Dim button = box.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer.ToString())
                                        If box.Modal AndAlso button IsNot Nothing Then
                                            timer.Stop()
                                            button.PerformClick()
@@ -126,5 +127,22 @@ Public Module Keyboard
         node.Checked = value
         Invoke(Tree(control), "OnAfterCheck", New TreeViewEventArgs(node, TreeViewAction.ByMouse))
     End Sub
+
+End Module
+
+Public Module Nodes
+
+    ''' <summary>The first node anywhere in the tree showing this text.</summary>
+    Public Function FindText(control As UCRepository.UCRepository, text As String) As TreeNode
+        Dim pending As New Queue(Of TreeNode)(Tree(control).Nodes.Cast(Of TreeNode))
+        While pending.Count > 0
+            Dim node = pending.Dequeue()
+            If node.Text = text Then Return node
+            For Each child As TreeNode In node.Nodes
+                pending.Enqueue(child)
+            Next
+        End While
+        Return Nothing
+    End Function
 
 End Module
