@@ -111,7 +111,9 @@ Namespace GalteZa
             If pg IsNot Nothing Then Return pg.SqlState.StartsWith("28")
             Dim ms = TryCast(ex, SqlException)
             If ms IsNot Nothing Then Return ms.Number = 18456
-            Return ex.Message.IndexOf("Access denied", StringComparison.OrdinalIgnoreCase) >= 0
+            ' A password the server asks for but was not given, or MySQL's refusal.
+            Return ex.Message.IndexOf("password", StringComparison.OrdinalIgnoreCase) >= 0 OrElse
+                   ex.Message.IndexOf("Access denied", StringComparison.OrdinalIgnoreCase) >= 0
         End Function
 
         Public Function ValidateConnectionStatus() As Connection_Status_Enum

@@ -108,8 +108,11 @@ Public Module Harness
         Return nodes.FirstOrDefault()
     End Function
 
+    ''' <summary>A server under &lt;All&gt; clicked with the mouse.</summary>
     Public Sub SelectServer(control As UCRepository.UCRepository, name As String)
-        Tree(control).SelectedNode = FindNode(control, name, "<All>")
+        Dim node = FindNode(control, name, "<All>")
+        Tree(control).SelectedNode = node
+        Invoke(Tree(control), "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))
     End Sub
 
 End Module
