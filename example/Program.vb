@@ -8,12 +8,12 @@ Imports UCRepository
 ''' </summary>
 Module Program
 
+    ' The dialogs dispose their form when they save or cancel, so it is shown without a modal loop.
     Private Sub ShowInForm(dialog As UserControl, title As String)
-        Using host As New Form With {.Text = title, .ClientSize = dialog.Size, .StartPosition = FormStartPosition.CenterParent}
-            dialog.Dock = DockStyle.Fill
-            host.Controls.Add(dialog)
-            host.ShowDialog()
-        End Using
+        Dim host As New Form With {.Text = title, .ClientSize = dialog.Size, .StartPosition = FormStartPosition.CenterScreen}
+        dialog.Dock = DockStyle.Fill
+        host.Controls.Add(dialog)
+        host.Show()
     End Sub
 
     <STAThread>

@@ -145,8 +145,9 @@ Public Class EditTests
         Assert.Equal(3, control.RepositoryItems.ServersInGroup("<All>").Rows.Count)
 
         Tree(control).SelectedNode = FindNode(control, "Team")
+        Tree(control).Focus()
         AnswerNextMessageBox(DialogResult.Yes)
-        ClickButton(Field(Of DLAlphaButton)(control, "btnDelete"))
+        Press(Tree(control), Keys.Delete)
         Assert.Null(FindNode(control, "Team"))
         Assert.Equal(0, control.RepositoryItems.groupsLoadAll().Rows.Count)
         Close(control)

@@ -49,7 +49,9 @@ Public Module Harness
         Return control
     End Function
 
+    ''' <summary>Closes the host form; instant groups are on again, as the registry's default has them.</summary>
     Public Sub Close(control As UCRepository.UCRepository)
+        Call New DLRegistry With {.AppName = "MainRepository"}.SetValue("InstantGroups", "True")
         control.FindForm().Dispose()
         Pump()
     End Sub
