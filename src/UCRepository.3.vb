@@ -241,7 +241,7 @@ Partial Public Class UCRepository
             ' String.Contains is an ordinal, case-sensitive match, so the case of DesiredImageKey
             ' must match the ImageKey text.
             If eNode.ImageKey.Contains(DesiredImageKey) Then
-                ReturnString = eNode.Text
+                ReturnString = eNode.Name
                 Return ReturnString
             Else
                 ReturnString = GetSelectedItemByImageKeyRecursive(eNode.Parent, DesiredImageKey)

@@ -104,7 +104,7 @@ Public Class EditTests
 
     <Fact>
     Public Sub Job08_AddSubgroupAndEditGroup()
-        Dim control = Hosted()
+        Dim control = Hosted(Sub(c) c.GroupNumberDisplay = UCRepository.UCRepository.GroupNumberDisplayEnum.DisplayTextNumber)
         control.RepositoryItems.groupSave("Parent", Guid.Empty, Nothing, 0)
         ClickButton(Field(Of DLAlphaButton)(control, "btnAddGroup"))
         Dim parents = Field(Of ComboBox)(GroupDialog, "cboGroups")

@@ -145,6 +145,8 @@ Public Class TreeTests
             Assert.True(Pump(Function() FindText(control, "By Status") IsNot Nothing AndAlso FindText(control, "By Status").Nodes.Count > 0, 60))
             Dim byStatus = FindText(control, "By Status")
             Assert.Equal(2, byStatus.Nodes("Online").Nodes.Count)
+            Tree(control).SelectedNode = byStatus.Nodes("Online").Nodes(0)
+            Assert.Equal(Tree(control).SelectedNode.Text, control.selectedServer)
             Assert.Equal(Offline, byStatus.Nodes("Offline").Nodes(0).Text)
             Assert.Equal(BadLogin, byStatus.Nodes("Login Failed").Nodes(0).Text)
             Dim versions = FindText(control, "By Version/Edition").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToList()
