@@ -126,6 +126,9 @@ Public Class EditTests
 
         Press(Tree(control), Keys.G Or Keys.Alt)
         Assert.False(GroupDialog.IsDisposed)
+        GroupDialog = Nothing
+        Field(Of ToolStripMenuItem)(control, "GroupToolStripMenuItem").PerformClick()
+        Assert.NotNull(GroupDialog)
         Close(control)
     End Sub
 

@@ -156,7 +156,7 @@ Public Class TreeTests
             Assert.Equal("Online", rows.Single(Function(r) r("ServerLogicalName").ToString() = Reachable)("LastConnectionStatus"))
 
             control.RepositoryItems.serverDelete(Offline)
-            Invoke(control, "mnuMain_RefreshIntantGroups_Click", Nothing, EventArgs.Empty)
+            Field(Of ToolStripMenuItem)(control, "mnuMain_RefreshIntantGroups").PerformClick()
             Assert.Equal(2, Tree(control).Nodes.Cast(Of TreeNode).Count(Function(n) n.Text = "Instant Grouping"))
         Finally
             registry.SetValue("InstantGroups", "False")
