@@ -61,7 +61,7 @@ Namespace GalteZaUC.UserControls
             Next
             For Each n In found
                 If highlightFound Then n.BackColor = Color.Yellow
-                If expandFoundNodes AndAlso n.Parent IsNot Nothing Then n.Parent.EnsureVisible()
+                If expandFoundNodes Then n.EnsureVisible()
             Next
             If keepHighlightedNodes Then HighlightedNodes = found
             If found.Count > 0 Then
