@@ -39,6 +39,9 @@ Partial Public Class UCRepository
     End Sub
 
     Private Sub mnuMain_RefreshIntantGroups_Click(sender As Object, e As EventArgs) Handles mnuMain_RefreshIntantGroups.Click
+        ' The menu reads the status and version again, so the tables are dropped first.
+        DT_ServersByStatus = Nothing
+        DT_ServersByVersion = Nothing
         _handleInstantGroups()
     End Sub
 
@@ -159,7 +162,7 @@ Partial Public Class UCRepository
         If selectedServers Is Nothing Then selectedServers = New List(Of String)
         ' In multiple selection mode, OK needs at least one checked server. In single mode it
         ' needs a selected server.
-        If (MultipleSelection And selectedServers.Count > 0) Or (MultipleSelection = False And selectedServer IsNot Nothing) Then
+        If (MultipleSelection And selectedServers.Count > 0) Or (MultipleSelection = False And selectedServer <> "") Then
             btnSelectOK.Enabled = True
         Else
             btnSelectOK.Enabled = False

@@ -587,6 +587,7 @@ Partial Public Class UCRepository
 
             Dim l As List(Of TreeNode) = TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False, True, 0)
             lblNumSearchResults.Text = l.Count
+            _NodeNavigator = 0
             TreeView1.Select()
 
         End If
@@ -617,6 +618,7 @@ Partial Public Class UCRepository
         txtSuperSearch.SelectionStart = txtSuperSearch.TextLength
 
         Dim l As List(Of TreeNode) = TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False, True, 0)
+        _NodeNavigator = 0
 
     End Sub
 
@@ -725,7 +727,7 @@ Partial Public Class UCRepository
 
     Private Sub EnableDisableMenuByContext()
 
-        If selectedServer IsNot Nothing Then
+        If selectedServer <> "" Then
             mnuAssignServerToGroup.Visible = True
             mnuUnassignServerFromGroup.Visible = True
             ServerInfoToolStripMenuItem.Visible = True

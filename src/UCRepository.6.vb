@@ -64,7 +64,7 @@ Partial Public Class UCRepository
     ''' <summary>
     ''' Marshals itself onto the UI thread and returns. It runs only when both tables are loaded and
     ''' the tree already has server nodes, because the groups hold clones of those nodes found by
-    ''' tag. Each run adds another "Instant Grouping" root.
+    ''' tag. Each run replaces the "Instant Grouping" root.
     ''' </summary>
     Private Sub ApplyInstantGroupsToTree()
         Try
@@ -76,7 +76,8 @@ Partial Public Class UCRepository
             End If
             If DT_ServersByVersion IsNot Nothing And DT_ServersByStatus IsNot Nothing Then
                 If TreeView1.Nodes.Count > 0 Then
-                    Dim mNewNode As TreeNode = TreeView1.Nodes.Add("Instant Grouping")
+                    TreeView1.Nodes.RemoveByKey("Instant Grouping")
+                    Dim mNewNode As TreeNode = TreeView1.Nodes.Add("Instant Grouping", "Instant Grouping")
                     mNewNode.StateImageKey = "Group_Auto"
                     mNewNode.SelectedImageKey = "Group_Auto"
                     mNewNode.ImageKey = "Group_Auto"
@@ -505,7 +506,7 @@ Partial Public Class UCRepository
     ''' </summary>
     Public Function getServerConnectionString() As String
         Dim mConnectionString As String = ""
-        If selectedServer IsNot Nothing Then
+        If selectedServer <> "" Then
             Dim mSqlServer As GalteZa.SqlLib = getSelectedServerAsSqlLib()
             If mSqlServer IsNot Nothing Then
                 mConnectionString = mSqlServer.ConnectionString

@@ -124,10 +124,11 @@ Partial Public Class UCRepository
                                 Node.NodeFont = New Font(TreeView1.Font.FontFamily, 14, FontStyle.Bold)
                             End If
 
-                            ' The group icon shows the row count drawn into it, and it is
-                            ' added under a fixed key on every fill.
+                            ' The group icon shows the row count drawn into it, and it
+                            ' replaces the image under a fixed key on every fill.
                             Dim b As Image = TreeView1.ImageList.Images("Group_Yellow")
                             b = embedNumberInIcon(DT.Rows.Count, CType(b, Bitmap))
+                            TreeView1.ImageList.Images.RemoveByKey("Group_All")
                             TreeView1.ImageList.Images.Add("Group_All", b)
                             Node.ImageKey = "Group_All"
                             Node.SelectedImageKey = "Group_All"
@@ -186,6 +187,7 @@ Partial Public Class UCRepository
 
                             Dim b As Image = TreeView1.ImageList.Images("Group_Yellow")
                             b = embedNumberInIcon(DT.Rows.Count, CType(b, Bitmap))
+                            TreeView1.ImageList.Images.RemoveByKey("Group_Unassigned")
                             TreeView1.ImageList.Images.Add("Group_Unassigned", b)
                             Node.ImageKey = "Group_Unassigned"
                             Node.SelectedImageKey = "Group_Unassigned"

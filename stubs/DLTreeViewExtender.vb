@@ -6,7 +6,7 @@ Namespace GalteZaUC.UserControls
 
         Public Event NodeSelectedInSearch(TheNode As TreeNode)
 
-        ''' <summary>The nodes the last highlighting search found, in tree order.</summary>
+        ''' <summary>The nodes the last highlighting search found, in tree order; Nothing when it found none.</summary>
         Public Property HighlightedNodes As List(Of TreeNode)
 
         Private Iterator Function AllNodes(nodes As TreeNodeCollection, recursive As Boolean) As IEnumerable(Of TreeNode)
@@ -63,7 +63,7 @@ Namespace GalteZaUC.UserControls
                 If highlightFound Then n.BackColor = Color.Yellow
                 If expandFoundNodes Then n.EnsureVisible()
             Next
-            If keepHighlightedNodes Then HighlightedNodes = found
+            If keepHighlightedNodes Then HighlightedNodes = If(found.Count > 0, found, Nothing)
             If found.Count > 0 Then
                 If ensureFirstVisible AndAlso expandFoundNodes Then found(0).EnsureVisible()
                 If selectFirstFound AndAlso Not HasCollapsedParent(found(0)) Then

@@ -113,6 +113,11 @@ Public Class ActionTests
         Assert.Contains("Database=postgres", text)
         Field(Of ToolStripMenuItem)(control, "CopyConnectionStringToClipboardToolStripMenuItem").PerformClick()
         Assert.Equal(text, Clipboard.GetText())
+
+        Tree(control).SelectedNode = FindNode(control, "<All>")
+        Assert.Equal("", control.getServerConnectionString())
+        Field(Of ToolStripMenuItem)(control, "CopyConnectionStringToClipboardToolStripMenuItem").PerformClick()
+        Assert.Equal(text, Clipboard.GetText())
         Close(control)
     End Sub
 

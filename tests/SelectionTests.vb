@@ -25,8 +25,11 @@ Public Class SelectionTests
         Assert.Equal(1, closed)
 
         Tree(control).SelectedNode = FindNode(control, "<All>")
+        Invoke(Tree(control), "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(FindNode(control, "<All>"), MouseButtons.Left, 1, 0, 0))
         Invoke(Tree(control), "OnDoubleClick", EventArgs.Empty)
+        ClickButton(Field(Of DLAlphaButton)(control, "btnSelectOK"))
         Assert.Equal(4, selected.Count)
+        Assert.Equal(1, closed)
         Close(control)
     End Sub
 

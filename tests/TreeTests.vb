@@ -54,7 +54,9 @@ Public Class TreeTests
         control.MultipleSelection = True
         FindNode(control, "<All>").Expand()
         FindNode(control, "Team").Checked = True
+        control.RepositoryItems.ServerSave("Fifth", control.ConnectionSettings, "", Guid.Empty, True, Date.MinValue, Nothing)
         control.FillTree(False)
+        Assert.Equal(1, Tree(control).ImageList.Images.Keys.Cast(Of String).Count(Function(k) k = "Group_All"))
         Assert.True(Tree(control).Visible)
         Assert.True(FindNode(control, "<All>").IsExpanded)
         Assert.False(FindNode(control, "<Unassigned>").IsExpanded)
@@ -101,12 +103,27 @@ Public Class TreeTests
         ClickButton(Field(Of DLAlphaButton)(control, "btnSearchNavigatePrev"))
         Press(Tree(control), Keys.Oemcomma Or Keys.Shift)
         Assert.Same(Tree(control).HighlightedNodes(0), Tree(control).SelectedNode)
+        For i = 1 To 3
+            Press(Tree(control), Keys.OemPeriod Or Keys.Shift)
+        Next
 
         search.Text = "name"
         suggestions.SelectedIndex = 0
         Press(suggestions, Keys.Enter)
         Assert.Equal(ReachableByName, search.Text)
         Assert.False(suggestions.Visible)
+        ClickButton(Field(Of DLAlphaButton)(control, "btnSearchNavigateNext"))
+        Assert.Same(Tree(control).HighlightedNodes(1), Tree(control).SelectedNode)
+        search.Text = "local"
+        Press(search, Keys.Return)
+        Press(Tree(control), Keys.OemPeriod Or Keys.Shift)
+        Assert.Same(Tree(control).HighlightedNodes(1), Tree(control).SelectedNode)
+
+        search.Text = "nothing like it"
+        Press(search, Keys.Return)
+        Assert.Equal("0", Field(Of Label)(control, "lblNumSearchResults").Text)
+        ClickButton(Field(Of DLAlphaButton)(control, "btnSearchNavigateNext"))
+        ClickButton(Field(Of DLAlphaButton)(control, "btnSearchNavigatePrev"))
         Close(control)
     End Sub
 
@@ -155,9 +172,15 @@ Public Class TreeTests
             Dim rows = control.RepositoryItems.ServersInGroup("<All>").Rows.Cast(Of DataRow)
             Assert.Equal("Online", rows.Single(Function(r) r("ServerLogicalName").ToString() = Reachable)("LastConnectionStatus"))
 
-            control.RepositoryItems.serverDelete(Offline)
+            Dim late = control.ConnectionSettings.Clone()
+            late.Server_Address = "127.0.0.3"
+            late.Server_Port = 1
+            control.RepositoryItems.ServerSave("Late", late, "", Guid.Empty, True, Date.MinValue, Nothing)
             Field(Of ToolStripMenuItem)(control, "mnuMain_RefreshIntantGroups").PerformClick()
-            Assert.Equal(2, Tree(control).Nodes.Cast(Of TreeNode).Count(Function(n) n.Text = "Instant Grouping"))
+            Assert.True(Pump(Function() FindText(control, "By Status").Nodes("Offline").Nodes.Count = 2, 60))
+            Assert.Equal(1, Tree(control).Nodes.Cast(Of TreeNode).Count(Function(n) n.Text = "Instant Grouping"))
+            rows = control.RepositoryItems.ServersInGroup("<All>").Rows.Cast(Of DataRow)
+            Assert.False(IsDBNull(rows.Single(Function(r) r("ServerLogicalName").ToString() = "Late")("LastConnectionStatus")))
         Finally
             registry.SetValue("InstantGroups", "False")
         End Try
