@@ -51,11 +51,11 @@ Partial Public Class UCRepository
 
     Private Sub WaitForWorkerToFinish(workerPool() As System.ComponentModel.BackgroundWorker, Optional maxLoops As Long = 1000000)
         ' Application.DoEvents keeps the UI pumping while the workers run, so other event handlers
-        ' can run in the middle of this wait.
+        ' can run in the middle of this wait. It ends as soon as any worker of the pool is idle.
         For v = 0 To maxLoops
             For Each thread In workerPool
                 If thread IsNot Nothing AndAlso thread.IsBusy = False Then
-                    Exit For
+                    Exit Sub
                 Else
                     Application.DoEvents()
                     Threading.Thread.Sleep(20)
@@ -66,7 +66,8 @@ Partial Public Class UCRepository
 
     ''' <summary>
     ''' Five workers share this handler and walk the same FillDatabaseObjects list. RunStatus 0
-    ''' marks an entry not yet filled, 1 a successful FillObjectList and 2 a failed one.
+    ''' marks an entry not yet filled, 3 one that a worker is filling, 1 a successful
+    ''' FillObjectList and 2 a failed one. The list is read and written under its own lock.
     ''' </summary>
     Private Sub bgGetDatabaseObjects_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bgGetDatabaseObjects.DoWork,
         bgGetDatabaseObjects2.DoWork,
@@ -76,7 +77,15 @@ Partial Public Class UCRepository
         If Not _AllowExpandDatabases Then Exit Sub
         For i = 0 To FillDatabaseObjects.Count - 1
             Try
-                Dim run As FillDatabaseObjectsStruct = FillDatabaseObjects(i)
+                Dim run As FillDatabaseObjectsStruct
+                Dim taken As FillDatabaseObjectsStruct
+                SyncLock FillDatabaseObjects
+                    run = FillDatabaseObjects(i)
+                    taken = run
+                    taken.RunStatus = 3
+                    ' The entry is taken before the fill, so no other worker fills it too.
+                    If run.RunStatus = 0 Then FillDatabaseObjects(i) = taken
+                End SyncLock
                 Dim thisSQLObjectList As DLSqlServerObjectList
                 If run.RunStatus = 0 Then
                     thisSQLObjectList = run.sqlObjects
@@ -88,9 +97,11 @@ Partial Public Class UCRepository
                     Else
                         run.RunStatus = 2
                     End If
-                    ' The changed RunStatus only takes effect once the entry is stored back at
-                    ' index i.
-                    FillDatabaseObjects(i) = run
+                    ' The changed RunStatus only takes effect once the entry is stored back where
+                    ' it stands now, since the completion handler may have removed entries before it.
+                    SyncLock FillDatabaseObjects
+                        FillDatabaseObjects(FillDatabaseObjects.IndexOf(taken)) = run
+                    End SyncLock
                 End If
             Catch ex As Exception
                 ' Errors are logged per entry as warnings, so one failing server does not stop the
@@ -102,12 +113,16 @@ Partial Public Class UCRepository
     End Sub
 
     ''' <summary>
-    ''' Only two of the five workers are wired here. BackgroundWorker raises RunWorkerCompleted on
-    ''' the thread that started it, so PopulateTreeView can touch TreeView1 directly.
+    ''' All five workers are wired here. BackgroundWorker raises RunWorkerCompleted on the thread
+    ''' that started it, so PopulateTreeView can touch TreeView1 directly.
     ''' </summary>
     Private Sub bgGetDatabaseObjects_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgGetDatabaseObjects.RunWorkerCompleted,
-        bgGetDatabaseObjects2.RunWorkerCompleted
+        bgGetDatabaseObjects2.RunWorkerCompleted,
+        bgGetDatabaseObjects3.RunWorkerCompleted,
+        bgGetDatabaseObjects4.RunWorkerCompleted,
+        bgGetDatabaseObjects5.RunWorkerCompleted
 
+        SyncLock FillDatabaseObjects
         For i = 0 To FillDatabaseObjects.Count - 1
             ' The upper bound is fixed when the loop starts, so after removals i can pass the
             ' shrunken Count. With 3 entries, removing index 1 turns i back to 0, then i = 1 reads
@@ -120,8 +135,8 @@ Partial Public Class UCRepository
                     Dim thisSQLObjectList As DLSqlServerObjectList
                     thisSQLObjectList = run.sqlObjects
                     thisSQLObjectList.PopulateTreeView(TreeView1, run.DesiredTreeNode, False)
-                    ' Only entries with RunStatus 1 leave the list. Entries with status 0 or 2
-                    ' stay, and a later run can see them again.
+                    ' Only entries with RunStatus 1 leave the list. Entries with status 0, 2 or
+                    ' 3 stay, and a later run can see them again.
                     FillDatabaseObjects.Remove(run)
                     ' Stepping back means the entry that moved into position i is checked on the
                     ' next pass instead of being skipped.
@@ -129,6 +144,7 @@ Partial Public Class UCRepository
                 End If
             End If
         Next
+        End SyncLock
 
     End Sub
 

@@ -312,13 +312,15 @@ Partial Public Class UCRepository
 
             If e.KeyCode = Keys.Delete Then _confirmDeleteServer()
 
-            If e.KeyValue = ">" Then
+            ' KeyValue is a key code, so it is compared with the characters' codes. Shift with
+            ' period or comma, which type > and <, steps in Global_Control_KeyDown.
+            If e.KeyValue = AscW(">") Then
 
                 _SearchResultsTagNext(True)
 
             End If
 
-            If e.KeyCode = "<" Then
+            If e.KeyValue = AscW("<") Then
 
                 _SearchResultsTagNext(False)
 
@@ -1116,10 +1118,11 @@ Partial Public Class UCRepository
 
             If EnableInstantGroups = True Then
 
-                mAllServerVersions = New SQLLibMultiplier(PW.myLogger) With {.MaximumThreads = 15}
+                mAllServerVersions = New SQLLibMultiplier(PW.myLogger)
                 ' The five-second limit applies to the connection timeout only, because this call
                 ' also passes True for ignoreDefaultDatabase; query timeouts stay as stored.
                 mAllServerVersions = getRepositoryAsSQLLibMultiplierObject(True, 5)
+                mAllServerVersions.MaximumThreads = 15
 
                 Dim l As DataTable = mAllServerVersions.getSQLServerVersion(True)
 
@@ -1145,8 +1148,8 @@ Partial Public Class UCRepository
             If EnableInstantGroups = True Then
 
                 mAllServerStatus = New SQLLibMultiplier(PW.myLogger)
-                mAllServerStatus.MaximumThreads = 15
                 mAllServerStatus = getRepositoryAsSQLLibMultiplierObject(True, 5)
+                mAllServerStatus.MaximumThreads = 15
 
                 Dim l As DataTable = mAllServerStatus.ValidateConnectionStatus
 

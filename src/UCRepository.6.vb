@@ -205,8 +205,10 @@ Partial Public Class UCRepository
                                 End If
                                 mServersInVersionNodes = New TreeNode
                                 'Create a copy of the original server item
-                                mServersInVersionNodes = TreeView1.getNodeByTag(mrow(0)).Clone()
-                                mNewNode.Nodes.Add(mServersInVersionNodes)
+                                mServersInVersionNodes = TreeView1.getNodeByTag(mrow(0))
+                                ' A server with no node in the main tree is left out of its version
+                                ' group, as in the status groups above.
+                                If mServersInVersionNodes IsNot Nothing Then mNewNode.Nodes.Add(mServersInVersionNodes.Clone())
                             Next
                             For Each tn In ArrayEmbedNumberInTreenode
                                 Me.EmbedNumberInTreenode(tn, "Group", TreeView1.ImageList)
@@ -358,7 +360,7 @@ Partial Public Class UCRepository
     End Sub
     ''' <summary>
     ''' Builds one command line. With database "Sales" and table "dbo.Orders" it becomes: exe
-    ''' /connect:{id} /query:"SELECT * FROM Sales.dbo.Orders" /backupfile:Orders.sqz. Nothing
+    ''' /connect:{id} /query:"SELECT * FROM Sales.dbo.Orders" /backupfile:"Orders.sqz". Nothing
     ''' launches when the product executable is empty.
     ''' </summary>
     Private Sub ConnectSelectedServer_GalteZaProduct(WhichProduct As GalteZa.Common.DLProductInfo.ProductsEnum, Optional AdditionalArguments As String = Nothing)
@@ -380,7 +382,7 @@ Partial Public Class UCRepository
                 If selectedTable <> "" Then
                     mDBTable += selectedTable.Replace("""", "")
                     mStr += " /query:""" & "SELECT * FROM " & mDBTable & """"
-                    mStr += " /backupfile:" & Replace(selectedTable.Replace("""", ""), "dbo.", "") & ".sqz"
+                    mStr += " /backupfile:""" & Replace(selectedTable.Replace("""", ""), "dbo.", "") & ".sqz"""
                 End If
             End If
             If AdditionalArguments IsNot Nothing Then
@@ -436,7 +438,7 @@ Partial Public Class UCRepository
     ''' <summary>
     ''' A node must be selected, since its Name is read without a check. The request is queued in
     ''' FillDatabaseObjects before any worker starts, then the first idle worker of the five is
-    ''' started.
+    ''' started, once one is idle.
     ''' </summary>
     Public Sub ExpandDatabaseObjectsAsync()
         Dim mSelectedServer As GalteZa.SqlLib = getSelectedServerAsSqlLib()
@@ -446,7 +448,9 @@ Partial Public Class UCRepository
         aStruct.DesiredTreeNodeName = TreeView1.SelectedNode.Name
         aStruct.RunStatus = 0
         aStruct.sqlObjects = mDBO
-        FillDatabaseObjects.Add(aStruct)
+        SyncLock FillDatabaseObjects
+            FillDatabaseObjects.Add(aStruct)
+        End SyncLock
         If bgGetDatabaseObjects.IsBusy = False Then
             bgGetDatabaseObjects.RunWorkerAsync()
         ElseIf bgGetDatabaseObjects2.IsBusy = False Then
@@ -458,8 +462,8 @@ Partial Public Class UCRepository
         ElseIf bgGetDatabaseObjects5.IsBusy = False Then
             bgGetDatabaseObjects5.RunWorkerAsync()
         Else
-            ' When all five workers are busy, the calling thread blocks in WaitForWorkerToFinish.
-            ' This branch starts no worker itself, and the request stays in the list.
+            ' When all five workers are busy, the calling thread blocks in WaitForWorkerToFinish
+            ' until one is idle, then starts it for the request that stays in the list.
             WriteToLog("All DB-Object Workers are currently busy. Please hold...", GalteZa.DLLogger.LogSeverity_Enum.Warning, "")
             Dim mWorkers(4) As System.ComponentModel.BackgroundWorker
             mWorkers(0) = bgGetDatabaseObjects
@@ -468,6 +472,7 @@ Partial Public Class UCRepository
             mWorkers(3) = bgGetDatabaseObjects4
             mWorkers(4) = bgGetDatabaseObjects5
             WaitForWorkerToFinish(mWorkers, 1000000)
+            mWorkers.FirstOrDefault(Function(w) Not w.IsBusy)?.RunWorkerAsync()
             WriteToLog("OK, Let's go!", GalteZa.DLLogger.LogSeverity_Enum.Information, "")
         End If
 

@@ -100,6 +100,7 @@ Partial Public Class UCRepository
                 With TreeView1
                     .SuspendLayout()
                     .Nodes.Clear()
+                    txtSuperSearch.AutoCompleteCustomSource.Clear()
 
                     .Visible = False
                     pSearchPanel.Visible = False
@@ -336,11 +337,11 @@ Partial Public Class UCRepository
                         End While
 
 
-                        If UseDynamicFonts Then
+                        If UseDynamicFonts And MaxFontSize > 0 Then
                             ' Row height follows the largest group font. For example, 16 × 1.6
                             ' = 25.6, which becomes 26 when assigned to the Integer property.
-                            ' If no group is added, MaxFontSize stays 0. ItemHeight is only
-                            ' set inside this group block.
+                            ' If no group is added, MaxFontSize stays 0 and the rows follow the
+                            ' tree font as below. ItemHeight is only set inside this group block.
                             .ItemHeight = MaxFontSize * 1.6
                         Else
                             ' For example, a 9 pt tree font gives rows 18 pixels high.
@@ -378,7 +379,8 @@ Partial Public Class UCRepository
                     End If
 
                     If TreeViewBuffer IsNot Nothing Then
-                        TreeView1.SelectedNode = TreeViewBuffer.SelectedNode
+                        ' The selection is taken over by the rebuilt node of the same name.
+                        If TreeViewBuffer.SelectedNode IsNot Nothing Then TreeView1.SelectedNode = .Nodes.Find(TreeViewBuffer.SelectedNode.Name, True).FirstOrDefault()
                         ' Only top-level nodes are matched against the clone by Name, so
                         ' expansion and check state are restored for root groups only, not for
                         ' nested groups or servers. nodeBuffer is untyped, so .name and
@@ -408,6 +410,13 @@ Partial Public Class UCRepository
                 End If
             Catch ex As Exception
                 ReportError(ex, "Repository.FillTree")
+                ' A failed fill shows the tree and the search panel again, and stops the wait marks.
+                gLoading.Visible = False
+                gLoading.Active = False
+                Me.Cursor = Cursors.Default
+                pSearchPanel.Visible = True
+                TreeView1.ResumeLayout()
+                TreeView1.Visible = True
             End Try
 
             ' These steps still run after a fill error has been caught and reported above.
@@ -515,6 +524,7 @@ Partial Public Class UCRepository
 
         Catch ex As Exception
             ReportError(ex)
+            pProgressbarPanel.Visible = False
             DeployRepositoryDatabase = False
         End Try
     End Function

@@ -61,12 +61,39 @@ Public Class ActionTests
         Assert.Equal("table", database.Nodes("public.repositoryservers").ImageKey)
         Assert.NotNull(server.Nodes("postgres"))
 
-        SelectServer(control, ReachableByName)
+        ' A request made while all five workers are busy waits only until one of them is idle,
+        ' and that worker fills it. "Silent" answers no login; it drops its connections after 15 s.
+        Dim silent As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        silent.Start()
+        Threading.Tasks.Task.Delay(15000).ContinueWith(Sub(t) silent.Stop())
+        Dim settings = control.ConnectionSettings.Clone()
+        settings.Server_Port = CType(silent.LocalEndpoint, Net.IPEndPoint).Port
+        control.RepositoryItems.ServerSave("Silent", settings, "", Guid.Empty, True, Date.MinValue, Nothing)
+        SelectServer(control, "Silent")
         control.ExpandDatabaseObjectsAsync()
+        Threading.Thread.Sleep(500)
         SelectServer(control, Offline)
+        For i = 1 To 4
+            control.ExpandDatabaseObjectsAsync()
+        Next
+        SelectServer(control, ReachableByName)
+        Dim waited = Stopwatch.StartNew()
         control.ExpandDatabaseObjectsAsync()
+        Assert.True(waited.Elapsed.TotalSeconds < 10)
         Assert.True(Pump(Function() FindNode(control, ReachableByName, "<All>").Nodes.Count > 0))
         Assert.Empty(FindNode(control, Offline, "<All>").Nodes)
+        silent.Stop()
+        Dim idle = Function() Enumerable.Range(1, 5).All(Function(n) Not Field(Of ComponentModel.BackgroundWorker)(control, "bgGetDatabaseObjects" & If(n = 1, "", CStr(n))).IsBusy)
+        Assert.True(Pump(idle))
+
+        ' Requests made together: each is filled once, also by the third and fourth worker.
+        For Each name In {Offline, BadLogin, Reachable, ReachableByName}
+            Tree(control).SelectedNode = FindNode(control, name, "<Unassigned>")
+            control.ExpandDatabaseObjectsAsync()
+        Next
+        Assert.True(Pump(idle))
+        Assert.Single(FindNode(control, Reachable, "<Unassigned>").Nodes.Find("postgres", False))
+        Assert.Single(FindNode(control, ReachableByName, "<Unassigned>").Nodes.Find("postgres", False))
         Close(control)
     End Sub
 

@@ -22,7 +22,11 @@ Public Class TreeTests
         Dim control = NewRepository(Sub(c)
                                         c.GroupNumberDisplay = UCRepository.UCRepository.GroupNumberDisplayEnum.DisplayTextNumber
                                         c.TreeShowConnectedGroup = True
+                                        c.UseDynamicFonts = True
                                     End Sub)
+        ' Dynamic fonts with no group at all
+        control.FillTree(True)
+        Assert.True(Tree(control).ItemHeight > 0)
         control.RepositoryItems.groupSave("Parent", Guid.Empty, Nothing, 0)
         control.RepositoryItems.groupSave("Child", Guid.Empty, "Parent", 0)
         control.RepositoryItems.serverGroupAssign(Reachable, "Child")
@@ -77,6 +81,12 @@ Public Class TreeTests
             Assert.Equal(1, asked)
             control.FillTree(True, False)
             Assert.Equal(1, asked)
+            ' A fill that fails part-way: the database is there, the repository's tables are not.
+            registry.SetValue("Database", "postgres")
+            control.AsyncLoad = True
+            control.FillTree(True)
+            Assert.True(Tree(control).Visible AndAlso Field(Of Panel)(control, "pSearchPanel").Visible)
+            Assert.False(Field(Of MRG.Controls.UI.LoadingCircle)(control, "gLoading").Visible)
         Finally
             registry.SetValue("Database", "DLRepository")
         End Try
@@ -118,6 +128,12 @@ Public Class TreeTests
         Press(search, Keys.Return)
         Press(Tree(control), Keys.OemPeriod Or Keys.Shift)
         Assert.Same(Tree(control).HighlightedNodes(1), Tree(control).SelectedNode)
+        ' The control's own key press steps once and reports no error.
+        Dim castErrors = Function() Text.RegularExpressions.Regex.Matches(IO.File.ReadAllText(Logger.logFilename), "InvalidCastException").Count
+        Dim before = castErrors()
+        Press(control, Keys.OemPeriod Or Keys.Shift)
+        Assert.Same(Tree(control).HighlightedNodes(2), Tree(control).SelectedNode)
+        Assert.Equal(before, castErrors())
 
         search.Text = "nothing like it"
         Press(search, Keys.Return)
@@ -181,6 +197,9 @@ Public Class TreeTests
             Assert.Equal(1, Tree(control).Nodes.Cast(Of TreeNode).Count(Function(n) n.Text = "Instant Grouping"))
             rows = control.RepositoryItems.ServersInGroup("<All>").Rows.Cast(Of DataRow)
             Assert.False(IsDBNull(rows.Single(Function(r) r("ServerLogicalName").ToString() = "Late")("LastConnectionStatus")))
+            ' A server deleted after the status and version were read: the tree refills from them.
+            control.RepositoryItems.serverDelete("Late")
+            Assert.Contains(FindText(control, "By Version/Edition").Nodes.Cast(Of TreeNode), Function(n) n.Text.StartsWith("PostgreSQL "))
         Finally
             registry.SetValue("InstantGroups", "False")
         End Try
