@@ -11,7 +11,7 @@ Partial Public Class UCRepository
 
 #Region "Extra Obsolete Properties"
 
-#Region "FindAndMark"
+#Region "FindAndHighlight"
 
     ''' <summary>
     ''' Finds and marks an item in the treeview according to the specified if needed.
@@ -136,12 +136,12 @@ Partial Public Class UCRepository
     ''' <summary>
     ''' Tries to remove  the specified server from the virtual "Connected Servers" folder in the TreeView1.
     ''' </summary>
-    ''' <param name="StripeName">The server name.</param>
-    Private Sub Tree_RemoveServerFromOpened(StripeName As String)
+    ''' <param name="ServerName">The server name.</param>
+    Private Sub Tree_RemoveServerFromOpened(ServerName As String)
 
         ' Both lookups are by key; the string indexer returns Nothing for a missing folder or
         ' server, and Remove then throws.
-        TreeView1.Nodes("Connected Servers").Nodes(StripeName).Remove()
+        TreeView1.Nodes("Connected Servers").Nodes(ServerName).Remove()
 
 
     End Sub
@@ -149,14 +149,14 @@ Partial Public Class UCRepository
     ''' <summary>
     ''' Tries to add the specified server to the virtual "Connected Servers" folder in the TreeView1.
     ''' </summary>
-    ''' <param name="StripeName">The server name.</param>
-    Private Sub Tree_AddServerToOpened(StripeName As String)
+    ''' <param name="ServerName">The server name.</param>
+    Private Sub Tree_AddServerToOpened(ServerName As String)
 
-        If StripeName = "" Then Exit Sub
+        If ServerName = "" Then Exit Sub
 
         ' Empty names are skipped. The name is used as both key and text, so removal by the same
         ' name finds it; adding a name twice gives two nodes with one key.
-        TreeView1.Nodes("Connected Servers").Nodes.Add(StripeName, StripeName)
+        TreeView1.Nodes("Connected Servers").Nodes.Add(ServerName, ServerName)
 
 
     End Sub
@@ -186,7 +186,7 @@ Partial Public Class UCRepository
 
 #End Region
 
-#Region "Deploy"
+#Region "Search box keys"
 
     Private Sub txtSuperSearch_KeyDown(sender As Object, e As KeyEventArgs) Handles txtSuperSearch.KeyDown
         ' This runs alongside Global_Control_KeyDown on the same key, which steps to the next or
@@ -259,7 +259,7 @@ Partial Public Class UCRepository
 
     End Sub
 
-    Private Sub getItemProperties()
+    Private Sub _DoEditSelectedObject()
 
         ' A selected server wins over a selected group when both are set.
         If selectedServer <> "" Then
@@ -366,7 +366,7 @@ Partial Public Class UCRepository
 
 #Region "ConfigureButtons"
 
-    Private Sub DlAlphaButton2_ButtonClick(sender As System.Object, e As System.EventArgs) Handles btnRefresh.ButtonClick
+    Private Sub btnRefresh_ButtonClick(sender As System.Object, e As System.EventArgs) Handles btnRefresh.ButtonClick
         FillTree(False, False)
     End Sub
 
@@ -376,7 +376,7 @@ Partial Public Class UCRepository
 
     End Sub
 
-    Private Sub btnConfig_ButtonClick(sender As Object, e As EventArgs) Handles btnMore.ButtonClick
+    Private Sub btnMore_ButtonClick(sender As Object, e As EventArgs) Handles btnMore.ButtonClick
 
         _showConfig()
 
@@ -409,7 +409,7 @@ Partial Public Class UCRepository
 
         Try
 
-            ' As in getItemProperties, a selected server is deleted before a selected group is
+            ' As in _DoEditSelectedObject, a selected server is deleted before a selected group is
             ' considered.
             If selectedServer IsNot Nothing And selectedServer <> "" Then
 
@@ -564,13 +564,13 @@ Partial Public Class UCRepository
 
     Private Sub btnEditServer_ButtonClick(sender As Object, e As EventArgs) Handles btnEditServer.ButtonClick
 
-        getItemProperties()
+        _DoEditSelectedObject()
 
     End Sub
 
-    Private Sub PropertiesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuEditObjectDetails.Click
+    Private Sub mnuEditObjectDetails_Click(sender As Object, e As EventArgs) Handles mnuEditObjectDetails.Click
 
-        getItemProperties()
+        _DoEditSelectedObject()
 
     End Sub
 
@@ -599,10 +599,10 @@ Partial Public Class UCRepository
 
 
     Private Sub txtSuperSearch_TextChanged(sender As Object, e As EventArgs) Handles txtSuperSearch.TextChanged
-        _textbox1Popup()
+        _searchBoxPopup()
     End Sub
 
-    Private Sub _textbox1Popup()
+    Private Sub _searchBoxPopup()
 
         Dim popupLoc As New Point
         ' The popup is placed 14 pixels right of the search box and 14 below the search panel, in
@@ -999,7 +999,7 @@ Partial Public Class UCRepository
 
     Public Function getRepositoryAsSQLLibMultiplierObject(Optional ignoreDefaultDatabase As Boolean = False, Optional forceTimeoutSec As Integer = -1) As SQLLibMultiplier
 
-        Dim sLimx As New SQLLibMultiplier(PW.myLogger)
+        Dim sL As New SQLLibMultiplier(PW.myLogger)
 
         ' As above, an error ends the loop but the multiplier built so far is returned;
         ' forceTimeoutSec only touches the connection timeout here, never the query timeout.
@@ -1007,13 +1007,13 @@ Partial Public Class UCRepository
 
             Dim RepoDt As DataTable = _RepositoryItems.ServersInGroup("<All>")
 
-            With sLimx
+            With sL
 
                 Dim sql As GalteZa.SqlLib
 
-                For Each ept In RepoDt.Rows
+                For Each serverRow In RepoDt.Rows
                     sql = New GalteZa.SqlLib(PW.myLogger)
-                    sql.Settings = RepositoryItems.serverDataRowToSqlLibSettings(ept)
+                    sql.Settings = RepositoryItems.serverDataRowToSqlLibSettings(serverRow)
 
                     If ignoreDefaultDatabase = True Then
 
@@ -1040,7 +1040,7 @@ Partial Public Class UCRepository
 
                     End If
 
-                    sLimx.SQLLibCollection.Add(sql)
+                    sL.SQLLibCollection.Add(sql)
 
                     sql = Nothing
 
@@ -1057,7 +1057,7 @@ Partial Public Class UCRepository
         End Try
 
 
-        Return sLimx
+        Return sL
 
 
     End Function

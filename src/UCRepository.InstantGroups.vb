@@ -84,7 +84,7 @@ Partial Public Class UCRepository
 
                     Dim mVersionGroupNode = mNewNode.Nodes.Add("By Version/Edition")
                     Dim mStatusGroupNode = mNewNode.Nodes.Add("By Status")
-                    Dim mServersInVersionNodes As TreeNode = Nothing
+                    Dim mServerNode As TreeNode = Nothing
 
                     mVersionGroupNode.ImageKey = "Group"
                     mVersionGroupNode.SelectedImageKey = "Group"
@@ -140,7 +140,7 @@ Partial Public Class UCRepository
                                     mNewNode = mStatusGroupNode.Nodes(mStatusName)
                                 End If
 
-                                mServersInVersionNodes = New TreeNode
+                                mServerNode = New TreeNode
                                 'Create a copy of the original server item
                                 Dim mClonedList As List(Of TreeNode) = TreeView1.getNodesByTag(mrow(0))
                                 For Each tn In mClonedList
@@ -153,8 +153,8 @@ Partial Public Class UCRepository
                                     ' out of its status group.
                                     If mClonedList.Count > 0 Then
 
-                                        mServersInVersionNodes = mClonedList(0).Clone()
-                                        mNewNode.Nodes.Add(mServersInVersionNodes)
+                                        mServerNode = mClonedList(0).Clone()
+                                        mNewNode.Nodes.Add(mServerNode)
                                     Else
                                         WriteToLog("Empty Group Error", GalteZa.DLLogger.LogSeverity_Enum.Warning, "")
                                     End If
@@ -203,12 +203,12 @@ Partial Public Class UCRepository
                                 Else
                                     mNewNode = mVersionGroupNode.Nodes(mVersionEditionName)
                                 End If
-                                mServersInVersionNodes = New TreeNode
+                                mServerNode = New TreeNode
                                 'Create a copy of the original server item
-                                mServersInVersionNodes = TreeView1.getNodeByTag(mrow(0))
+                                mServerNode = TreeView1.getNodeByTag(mrow(0))
                                 ' A server with no node in the main tree is left out of its version
                                 ' group, as in the status groups above.
-                                If mServersInVersionNodes IsNot Nothing Then mNewNode.Nodes.Add(mServersInVersionNodes.Clone())
+                                If mServerNode IsNot Nothing Then mNewNode.Nodes.Add(mServerNode.Clone())
                             Next
                             For Each tn In ArrayEmbedNumberInTreenode
                                 Me.EmbedNumberInTreenode(tn, "Group", TreeView1.ImageList)
@@ -243,7 +243,7 @@ Partial Public Class UCRepository
         tn.SelectedImageKey = mKey
         Return mReturn
     End Function
-    Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1_OnlineStatus.DoWork
+    Private Sub BackgroundWorker1_OnlineStatus_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1_OnlineStatus.DoWork
         Try
             getAllServerStatuses()
         Catch ex As Exception
@@ -279,7 +279,7 @@ Partial Public Class UCRepository
     Private Sub BackgroundWorker1_OnlineStatus_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1_OnlineStatus.ProgressChanged
 
     End Sub
-    Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1_OnlineStatus.RunWorkerCompleted
+    Private Sub BackgroundWorker1_OnlineStatus_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1_OnlineStatus.RunWorkerCompleted
         Me.Background1Complete = True
         WriteToLog("BackgroundWorker1_RunWorkerCompleted", GalteZa.DLLogger.LogSeverity_Enum.Information, "")
         ShowInstantGroupsWhenBackgroundIsDone()
@@ -401,7 +401,7 @@ Partial Public Class UCRepository
         ConnectSelectedServer_SSMS()
 
     End Sub
-    Private Sub ProfilerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles cMenu_Connect_Profiler.Click
+    Private Sub cMenu_Connect_Profiler_Click(sender As Object, e As EventArgs) Handles cMenu_Connect_Profiler.Click
         ConnectSelectedServer_Profiler()
     End Sub
     ''' <summary>
@@ -420,8 +420,8 @@ Partial Public Class UCRepository
                 mGuidString = mGuidString.Replace("}", "")
                 'parameter was supplied, let's validate it as guid
                 If mhelp.IsGuid(mGuidString, True) Then
-                    Dim mInrGuid As Guid = New Guid(mGuidString)
-                    Dim mServer As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer = Me.RepositoryItems.serverLoad(mInrGuid, Nothing, Nothing)
+                    Dim mServerGuid As Guid = New Guid(mGuidString)
+                    Dim mServer As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer = Me.RepositoryItems.serverLoad(mServerGuid, Nothing, Nothing)
                     If mServer.serverAddress Is Nothing Then
                         PW.WriteDebug("Invalid auto-connect guid sent: " & mGuidString, 8, 2)
                     Else

@@ -38,7 +38,7 @@ Partial Public Class UCRepository
         Clipboard.SetText(ConnectionStr)
     End Sub
 
-    Private Sub mnuMain_RefreshIntantGroups_Click(sender As Object, e As EventArgs) Handles mnuMain_RefreshIntantGroups.Click
+    Private Sub mnuMain_RefreshInstantGroups_Click(sender As Object, e As EventArgs) Handles mnuMain_RefreshInstantGroups.Click
         ' The menu reads the status and version again, so the tables are dropped first.
         DT_ServersByStatus = Nothing
         DT_ServersByVersion = Nothing

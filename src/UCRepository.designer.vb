@@ -71,7 +71,7 @@ Partial Class UCRepository
         Me.mnuMain_Reload = New System.Windows.Forms.ToolStripMenuItem("Reload")
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuMain_Configuration = New System.Windows.Forms.ToolStripMenuItem("Configuration")
-        Me.mnuMain_RefreshIntantGroups = New System.Windows.Forms.ToolStripMenuItem("Refresh instant groups")
+        Me.mnuMain_RefreshInstantGroups = New System.Windows.Forms.ToolStripMenuItem("Refresh instant groups")
         Me.ToolStripMenuItem6 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuMain_Version_Disabled = New System.Windows.Forms.ToolStripMenuItem("Shared Repository") With {.Enabled = False}
         Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripSeparator()
@@ -79,7 +79,7 @@ Partial Class UCRepository
         Me.mnuDebug = New System.Windows.Forms.ToolStripMenuItem("Debug", Nothing, New System.Windows.Forms.ToolStripItem() {Me.SwitchToMultipleSelectionToolStripMenuItem})
         Me.mnu_Repository_Main = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mnu_Repository_Main.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuMain_Reload, Me.ToolStripMenuItem1, Me.mnuMain_Configuration,
-            Me.mnuMain_RefreshIntantGroups, Me.ToolStripMenuItem6, Me.mnuMain_Version_Disabled, Me.ToolStripMenuItem2, Me.mnuDebug})
+            Me.mnuMain_RefreshInstantGroups, Me.ToolStripMenuItem6, Me.mnuMain_Version_Disabled, Me.ToolStripMenuItem2, Me.mnuDebug})
         '
         'DlWindowTitle1
         '

@@ -61,7 +61,7 @@ Partial Public Class UCRepository
     Friend WithEvents MoreActionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CopyConnectionStringToClipboardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents mnuMain_RefreshIntantGroups As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuMain_RefreshInstantGroups As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExpandToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     ''' <summary>
     ''' Each database-object worker can run only one job at a time. Starting a busy worker throws,
@@ -212,19 +212,12 @@ Partial Public Class UCRepository
     ''' </summary>
     Private Background2Complete As Boolean
 
-#Region "Try"
-
     ''' <summary>
     ''' Defaults to False until it is set, so code that tests it before any load treats the table as
     ''' not ready.
     ''' </summary>
     Private DTIsReady As Boolean
 
-#End Region
-
-#Region "Try 2 "
-
-#End Region
     ''' <summary>
     ''' Holds the collection with all the items
     ''' Base Version
@@ -234,15 +227,12 @@ Partial Public Class UCRepository
 
 #End Region
 
-#Region "Try 3"
-
     ''' <summary>
     ''' Allow the ShowInitStatus and SearchBar 
     ''' </summary>
     ''' <remarks></remarks>
     Private _showLowerStats As Boolean
 
-#End Region
 
 
 #Region "Front Office"

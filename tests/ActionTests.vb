@@ -4,7 +4,7 @@ Imports UCRepository
 Public Class ActionTests
 
     <Fact>
-    Public Sub Job11_PropertiesAndInfoRaiseTheMatchingRequest()
+    Public Sub PropertiesAndInfoRaiseTheMatchingRequest()
         Dim control = NewRepository(Sub(c) c.AllowExpandDatabases = True)
         control.RepositoryItems.groupSave("Team", Guid.Empty, Nothing, 0)
         control.FillTree(True)
@@ -44,7 +44,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub Job14_ExpandShowsDatabasesTablesAndCode()
+    Public Sub ExpandShowsDatabasesTablesAndCode()
         Dim control = NewRepository()
         control.FillTree(True)
         SelectServer(control, Reachable)
@@ -98,7 +98,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub Job15_ConnectWithStartsEachProgramForTheServer()
+    Public Sub ConnectWithStartsEachProgramForTheServer()
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "ucrepository-programs")
         Dim log = IO.Path.Combine(folder, "started.log")
         IO.Directory.CreateDirectory(folder)
@@ -131,7 +131,7 @@ Public Class ActionTests
     End Sub
 
     <Fact>
-    Public Sub Job16_CopyConnectionString()
+    Public Sub CopyConnectionString()
         Dim control = NewRepository()
         control.FillTree(True)
         SelectServer(control, ReachableByName)

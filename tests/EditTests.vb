@@ -36,7 +36,7 @@ Public Class EditTests
     End Function
 
     <Fact>
-    Public Sub Job06_AddServerSavesItAndTheTreeRefills()
+    Public Sub AddServerSavesItAndTheTreeRefills()
         Dim control = Hosted()
         ClickButton(Field(Of DLAlphaButton)(control, "btnAddServer"))
         Assert.True(ServerDialog.enforceInsert)
@@ -68,7 +68,7 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub Job06_EmptyNameOrServerSavesNothing()
+    Public Sub EmptyNameOrServerSavesNothing()
         Dim control = Hosted()
         Field(Of ToolStripMenuItem)(control, "ServerToolStripMenuItem").PerformClick()
         Field(Of TextBox)(ServerDialog, "txtServerName").Text = "No address"
@@ -84,7 +84,7 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub Job07_EditOpensTheStoredServerAndSavesChanges()
+    Public Sub EditOpensTheStoredServerAndSavesChanges()
         Dim control = Hosted()
         SelectServer(control, ReachableByName)
         ClickButton(Field(Of DLAlphaButton)(control, "btnEditServer"))
@@ -103,7 +103,7 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub Job08_AddSubgroupAndEditGroup()
+    Public Sub AddSubgroupAndEditGroup()
         Dim control = Hosted(Sub(c) c.GroupNumberDisplay = UCRepository.UCRepository.GroupNumberDisplayEnum.DisplayTextNumber)
         control.RepositoryItems.groupSave("Parent", Guid.Empty, Nothing, 0)
         ClickButton(Field(Of DLAlphaButton)(control, "btnAddGroup"))
@@ -133,7 +133,7 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub Job09_DeleteAsksThenRemovesServerOrGroup()
+    Public Sub DeleteAsksThenRemovesServerOrGroup()
         Dim control = Hosted()
         control.RepositoryItems.groupSave("Team", Guid.Empty, Nothing, 0)
         control.FillTree(True)
@@ -157,7 +157,7 @@ Public Class EditTests
     End Sub
 
     <Fact>
-    Public Sub Job10_AssignAndUnassignFromTheContextMenu()
+    Public Sub AssignAndUnassignFromTheContextMenu()
         Dim control = Hosted()
         control.RepositoryItems.groupSave("Team", Guid.Empty, Nothing, 0)
         control.FillTree(True)

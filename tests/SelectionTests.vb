@@ -5,7 +5,7 @@ Imports UCRepository
 Public Class SelectionTests
 
     <Fact>
-    Public Sub Job04_DoubleClickEnterMenuAndOkSelectOneServer()
+    Public Sub DoubleClickEnterMenuAndOkSelectOneServer()
         Dim control = NewRepository(Sub(c) c.EnterActsAsDoubleClick = True)
         control.FillTree(True)
         Dim selected As New List(Of String)
@@ -34,7 +34,7 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub Job05_CheckedServersAndGroupsAreSelectedTogether()
+    Public Sub CheckedServersAndGroupsAreSelectedTogether()
         Dim control = NewRepository()
         control.RepositoryItems.groupSave("Team", Guid.Empty, Nothing, 0)
         control.RepositoryItems.serverGroupAssign(Offline, "Team")
@@ -60,7 +60,7 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub Job18_ConnectArgumentFindsTheServer()
+    Public Sub ConnectArgumentFindsTheServer()
         Dim control = NewRepository()
         Dim id = control.RepositoryItems.serverLoad(Nothing, Nothing, ReachableByName).serverGuid
         Assert.Equal(ReachableByName, control.ServerLoadFromCommandLineArgs({"/other", "/connect:{" & id.ToString() & "}"}).serverLogicalname)
@@ -71,7 +71,7 @@ Public Class SelectionTests
     End Sub
 
     <Fact>
-    Public Sub Job20_CallsForHosts()
+    Public Sub CallsForHosts()
         Dim control = NewRepository()
         control.FillTree(True)
         control.FocusOnServer(ReachableByName, False)

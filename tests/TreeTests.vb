@@ -6,7 +6,7 @@ Imports UCRepository
 Public Class TreeTests
 
     <Fact>
-    Public Sub Job01_SettingsComeFromTheRegistrySeededOnFirstUse()
+    Public Sub SettingsComeFromTheRegistrySeededOnFirstUse()
         Registry.CurrentUser.DeleteSubKeyTree("Software\GalteZa\MainRepository", False)
         Dim control As New UCRepository.UCRepository(Logger, New DLRegistry)
         Dim settings = control.loadSettingsFromReg()
@@ -18,7 +18,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job02_FillTreeShowsEntriesGroupsCountsAndStats()
+    Public Sub FillTreeShowsEntriesGroupsCountsAndStats()
         Dim control = NewRepository(Sub(c)
                                         c.GroupNumberDisplay = UCRepository.UCRepository.GroupNumberDisplayEnum.DisplayTextNumber
                                         c.TreeShowConnectedGroup = True
@@ -47,7 +47,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job02_IconNumbersAndRefillKeepExpansionAndChecks()
+    Public Sub IconNumbersAndRefillKeepExpansionAndChecks()
         Dim control = NewRepository(Sub(c) c.GroupNumberDisplay = UCRepository.UCRepository.GroupNumberDisplayEnum.DisplayIconNumber)
         control.RepositoryItems.groupSave("Team", Guid.Empty, Nothing, 0)
         control.RepositoryItems.serverGroupAssign(Offline, "Team")
@@ -69,7 +69,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job02_UnreachableRepositoryAsksForConfiguration()
+    Public Sub UnreachableRepositoryAsksForConfiguration()
         Dim control = NewRepository()
         Dim registry As New DLRegistry With {.AppName = "MainRepository"}
         registry.SetValue("Database", "NoSuchRepository")
@@ -94,7 +94,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job03_SearchCountsHighlightsStepsAndSuggests()
+    Public Sub SearchCountsHighlightsStepsAndSuggests()
         Dim control = NewRepository()
         control.FillTree(True)
         Dim search = Field(Of TextBox)(control, "txtSuperSearch")
@@ -144,7 +144,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job12_ZoomStaysWithinBoundsAndIsRestored()
+    Public Sub ZoomStaysWithinBoundsAndIsRestored()
         Dim control = NewRepository()
         control.FillTree(True)
         Dim size = Tree(control).Font.Size
@@ -169,7 +169,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job13_InstantGroupsShowStatusAndVersionAndSaveTheStatus()
+    Public Sub InstantGroupsShowStatusAndVersionAndSaveTheStatus()
         Dim control = NewRepository()
         Dim registry As New DLRegistry With {.AppName = "MainRepository"}
         registry.SetValue("InstantGroups", "True")
@@ -192,7 +192,7 @@ Public Class TreeTests
             late.Server_Address = "127.0.0.3"
             late.Server_Port = 1
             control.RepositoryItems.ServerSave("Late", late, "", Guid.Empty, True, Date.MinValue, Nothing)
-            Field(Of ToolStripMenuItem)(control, "mnuMain_RefreshIntantGroups").PerformClick()
+            Field(Of ToolStripMenuItem)(control, "mnuMain_RefreshInstantGroups").PerformClick()
             Assert.True(Pump(Function() FindText(control, "By Status").Nodes("Offline").Nodes.Count = 2, 60))
             Assert.Equal(1, Tree(control).Nodes.Cast(Of TreeNode).Count(Function(n) n.Text = "Instant Grouping"))
             rows = control.RepositoryItems.ServersInGroup("<All>").Rows.Cast(Of DataRow)
@@ -207,7 +207,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job17_StatusListenerTurnsServerIcons()
+    Public Sub StatusListenerTurnsServerIcons()
         Dim control = NewRepository()
         control.FillTree(True)
         Dim multiplier = control.getRepositoryAsSQLLibMultiplierObject(True, 5)
@@ -219,7 +219,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job19_DeployCreatesTheRepositoryWithProgress()
+    Public Sub DeployCreatesTheRepositoryWithProgress()
         Dim control = NewRepository()
         Dim admin As New SqlLib(Logger) With {.Settings = control.ConnectionSettings.Clone()}
         admin.Settings.Database = "postgres"
@@ -237,7 +237,7 @@ Public Class TreeTests
     End Sub
 
     <Fact>
-    Public Sub Job21_TitleCloseButtonRaisesClosed()
+    Public Sub TitleCloseButtonRaisesClosed()
         Dim control = NewRepository()
         Dim closed = 0
         AddHandler control.Closed, Sub() closed += 1
