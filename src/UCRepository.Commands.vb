@@ -619,7 +619,7 @@ Partial Public Class UCRepository
         txtSuperSearch.Text = itemKey
         txtSuperSearch.SelectionStart = txtSuperSearch.TextLength
 
-        Dim l As List(Of TreeNode) = TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False, True, 0)
+        TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False, True, 0)
         _NodeNavigator = 0
 
     End Sub
@@ -702,7 +702,6 @@ Partial Public Class UCRepository
         Dim sGroupName As String = CType(sender, ToolStripMenuItem).Text
 
         _RepositoryItems.serverGroupAssign(selectedServer, sGroupName)
-        Exit Sub
 
     End Sub
 
@@ -715,13 +714,7 @@ Partial Public Class UCRepository
             Dim sGroupName As String = TreeView1.SelectedNode.Parent.Tag
             _RepositoryItems.serverGroupUnassign(selectedServer, sGroupName)
 
-            Exit Sub
-
         End If
-
-        Exit Sub
-
-
 
     End Sub
 
@@ -977,8 +970,6 @@ Partial Public Class UCRepository
 
                     sL.SQLLibCollection.Add(sql)
 
-                    sql = Nothing
-
                 Next
 
 
@@ -1041,8 +1032,6 @@ Partial Public Class UCRepository
                     End If
 
                     sL.SQLLibCollection.Add(sql)
-
-                    sql = Nothing
 
                 Next
 
@@ -1118,7 +1107,6 @@ Partial Public Class UCRepository
 
             If EnableInstantGroups = True Then
 
-                mAllServerVersions = New SQLLibMultiplier(PW.myLogger)
                 ' The five-second limit applies to the connection timeout only, because this call
                 ' also passes True for ignoreDefaultDatabase; query timeouts stay as stored.
                 mAllServerVersions = getRepositoryAsSQLLibMultiplierObject(True, 5)
@@ -1147,7 +1135,6 @@ Partial Public Class UCRepository
 
             If EnableInstantGroups = True Then
 
-                mAllServerStatus = New SQLLibMultiplier(PW.myLogger)
                 mAllServerStatus = getRepositoryAsSQLLibMultiplierObject(True, 5)
                 mAllServerStatus.MaximumThreads = 15
 

@@ -69,7 +69,6 @@ Partial Public Class UCRepository
                 .OuterCircleRadius = 20
                 .Active = True
                 .Visible = True
-                .Active = True
             End With
             Application.DoEvents()
 
@@ -93,8 +92,7 @@ Partial Public Class UCRepository
 
                 If TreeView1 IsNot Nothing Then
                     If TreeView1.Nodes.Count > 0 Then
-                        TreeViewBuffer = New DLTreeViewExtender
-                        TreeViewBuffer = TreeView1.Clone(TreeViewBuffer)
+                        TreeViewBuffer = TreeView1.Clone(New DLTreeViewExtender)
                     End If
                 End If
                 With TreeView1
@@ -232,7 +230,6 @@ Partial Public Class UCRepository
                         While j < DT_Groups.Rows.Count
                             Application.DoEvents()
                             GroupName = DT_Groups.Rows(j)("GroupName").ToString
-                            DT = Nothing
                             DT = _RepositoryItems.ServersInGroup(GroupName)
                             ' Rows with a null parentGroupGuid become root groups. Any other
                             ' row is placed under the first node anywhere in the tree whose
@@ -259,7 +256,7 @@ Partial Public Class UCRepository
                                 ' The label count comes from GetTotalServerCountForGroup,
                                 ' while the font size below uses DT.Rows.Count from
                                 ' ServersInGroup.
-                                Node.Text = GroupName & " (" & CType(RepositoryItems.GetTotalServerCountForGroup(GroupName), String) & ")"
+                                Node.Text = GroupName & " (" & RepositoryItems.GetTotalServerCountForGroup(GroupName) & ")"
                             Else
                                 Node.Text = GroupName
                             End If
@@ -397,8 +394,6 @@ Partial Public Class UCRepository
 
                         Next
 
-                        TreeViewBuffer = Nothing
-
                     End If
 
                     .ResumeLayout()
@@ -449,7 +444,6 @@ Partial Public Class UCRepository
                         .BackColor = DefaultBackColor
                         .Active = True
                         .Visible = True
-                        .Active = True
                     End With
 
 
@@ -537,7 +531,6 @@ Partial Public Class UCRepository
         End If
     End Sub
     Public Sub ZoomOut()
-        Dim FontF As FontFamily = TreeView1.Font.FontFamily
         ' Zoom stops at 8 pt, since 7 is rejected. Each step rebuilds the whole tree.
         Dim fontSize As Single = TreeView1.Font.Size - 1
         If fontSize > 7 Then
@@ -554,7 +547,6 @@ Partial Public Class UCRepository
             ' The objects are added under the currently selected node.
             dlso.TreeImageList = TreeView1.ImageList
             If dlso.FillObjectList Then dlso.PopulateTreeView(TreeView1, TreeView1.SelectedNode)
-            dlso = Nothing
         Else
             MsgBox("Currently not allowed", MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
         End If

@@ -140,7 +140,6 @@ Partial Public Class UCRepository
                                     mNewNode = mStatusGroupNode.Nodes(mStatusName)
                                 End If
 
-                                mServerNode = New TreeNode
                                 'Create a copy of the original server item
                                 Dim mClonedList As List(Of TreeNode) = TreeView1.getNodesByTag(mrow(0))
                                 For Each tn In mClonedList
@@ -181,7 +180,6 @@ Partial Public Class UCRepository
 
                             Dim mVersionEditionName As String
                             Dim AllVersionEditionGroupNodes As New List(Of TreeNode)
-                            mVersionEditionName = ""
                             ' Rows are sorted by VersionString and copied back, so version groups
                             ' are created in the version order of their first server rather than
                             ' in query order.
@@ -203,7 +201,6 @@ Partial Public Class UCRepository
                                 Else
                                     mNewNode = mVersionGroupNode.Nodes(mVersionEditionName)
                                 End If
-                                mServerNode = New TreeNode
                                 'Create a copy of the original server item
                                 mServerNode = TreeView1.getNodeByTag(mrow(0))
                                 ' A server with no node in the main tree is left out of its version
@@ -229,10 +226,7 @@ Partial Public Class UCRepository
     ''' group with the same base key and count. Always returns True.
     ''' </summary>
     Private Function EmbedNumberInTreenode(tn As TreeNode, imageListKey As String, theImageList As ImageList) As Boolean
-        Dim mReturn As Boolean = True
-        Dim mKey As String = ""
-
-        mKey = imageListKey & tn.GetNodeCount(False)
+        Dim mKey As String = imageListKey & tn.GetNodeCount(False)
         If theImageList.Images.ContainsKey(mKey) = False Then
             Dim properImage As Image = theImageList.Images(imageListKey)
             properImage = embedNumberInIcon(tn.GetNodeCount(False), properImage)
@@ -241,7 +235,7 @@ Partial Public Class UCRepository
 
         tn.ImageKey = mKey
         tn.SelectedImageKey = mKey
-        Return mReturn
+        Return True
     End Function
     Private Sub BackgroundWorker1_OnlineStatus_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1_OnlineStatus.DoWork
         Try
@@ -423,13 +417,12 @@ Partial Public Class UCRepository
                     Dim mServerGuid As Guid = New Guid(mGuidString)
                     Dim mServer As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer = Me.RepositoryItems.serverLoad(mServerGuid, Nothing, Nothing)
                     If mServer.serverAddress Is Nothing Then
-                        PW.WriteDebug("Invalid auto-connect guid sent: " & mGuidString, 8, 2)
+                        PW.WriteDebug("Invalid auto-connect guid sent: " & mGuidString, 8, GalteZa.DLLogger.LogSeverity_Enum.Debug)
                     Else
                         Return mServer
                     End If
                 End If
             End If
-            mhelp = Nothing
         Catch ex As Exception
             ReportError(ex, "ServerLoadFromCommandLineArgs", GalteZa.DLLogger.LogSeverity_Enum.Error, False, Nothing)
         End Try

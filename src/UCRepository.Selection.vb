@@ -6,16 +6,12 @@ Partial Public Class UCRepository
 
     Public ReadOnly Property selectedDatabase As String
         Get
-            Dim strDB As String = ""
-            strDB = GetSelectedItemByImageKeyRecursive(TreeView1.SelectedNode, "database")
-            Return strDB
+            Return GetSelectedItemByImageKeyRecursive(TreeView1.SelectedNode, "database")
         End Get
     End Property
     Public ReadOnly Property selectedGroup As String
         Get
-            Dim strGroup As String = ""
-            strGroup = GetSelectedItemByImageKeyRecursive(TreeView1.SelectedNode, "Group")
-            Return strGroup
+            Return GetSelectedItemByImageKeyRecursive(TreeView1.SelectedNode, "Group")
         End Get
     End Property
 
@@ -86,13 +82,11 @@ Partial Public Class UCRepository
                     ' The entry is taken before the fill, so no other worker fills it too.
                     If run.RunStatus = 0 Then FillDatabaseObjects(i) = taken
                 End SyncLock
-                Dim thisSQLObjectList As DLSqlServerObjectList
                 If run.RunStatus = 0 Then
-                    thisSQLObjectList = run.sqlObjects
-                    thisSQLObjectList.TreeFillStyle = DatabaseObjectsTreeFillStyle
-                    thisSQLObjectList.AllDatabases = True
-                    thisSQLObjectList.TreeImageList = TreeView1.ImageList
-                    If thisSQLObjectList.FillObjectList Then
+                    run.sqlObjects.TreeFillStyle = DatabaseObjectsTreeFillStyle
+                    run.sqlObjects.AllDatabases = True
+                    run.sqlObjects.TreeImageList = TreeView1.ImageList
+                    If run.sqlObjects.FillObjectList Then
                         run.RunStatus = 1
                     Else
                         run.RunStatus = 2
@@ -132,9 +126,7 @@ Partial Public Class UCRepository
 
                 Dim run As FillDatabaseObjectsStruct = FillDatabaseObjects(i)
                 If run.RunStatus = 1 Then
-                    Dim thisSQLObjectList As DLSqlServerObjectList
-                    thisSQLObjectList = run.sqlObjects
-                    thisSQLObjectList.PopulateTreeView(TreeView1, run.DesiredTreeNode, False)
+                    run.sqlObjects.PopulateTreeView(TreeView1, run.DesiredTreeNode, False)
                     ' Only entries with RunStatus 1 leave the list. Entries with status 0, 2 or
                     ' 3 stay, and a later run can see them again.
                     FillDatabaseObjects.Remove(run)
@@ -191,47 +183,41 @@ Partial Public Class UCRepository
     ''' </summary>
     Private Sub _markAllServersUnderGroup(GroupNode As TreeNode)
         Try
-            Dim tNode As TreeNode
-            tNode = GroupNode
             For Each item In GroupNode.Nodes
                 If item.ImageKey.Contains("Server") Then
-                    item.Checked = tNode.Checked
-                    If tNode.Checked Then
+                    item.Checked = GroupNode.Checked
+                    If GroupNode.Checked Then
                         If Not selectedServers.Exists(Function(p) p = item.Text) Then selectedServers.Add(item.Text)
                     Else
                         selectedServers.Remove(item.Text)
                     End If
                 ElseIf item.ImageKey.Contains("Group") Then
-                    item.Checked = tNode.Checked
+                    item.Checked = GroupNode.Checked
                     _markAllServersUnderGroup(item)
                 End If
             Next
-            tNode = Nothing
         Catch ex As Exception
             ReportError(ex)
         End Try
     End Sub
 
     Private Sub _HandleTreeClick(eNode As TreeNode)
-        Dim tNode As TreeNode
-        tNode = eNode
-
         Try
 
 
             If MultipleSelection Then
                 If selectedServers Is Nothing Then selectedServers = New List(Of String)
-                If tNode.ImageKey.Contains("Server") Then
-                    If tNode.Checked Then
-                        If Not selectedServers.Exists(Function(p) p = tNode.Text) Then selectedServers.Add(tNode.Text)
+                If eNode.ImageKey.Contains("Server") Then
+                    If eNode.Checked Then
+                        If Not selectedServers.Exists(Function(p) p = eNode.Text) Then selectedServers.Add(eNode.Text)
                     Else
-                        selectedServers.Remove(tNode.Text)
+                        selectedServers.Remove(eNode.Text)
                     End If
-                ElseIf tNode.ImageKey.Contains("Group") Then
-                    _markAllServersUnderGroup(tNode)
+                ElseIf eNode.ImageKey.Contains("Group") Then
+                    _markAllServersUnderGroup(eNode)
                     If AutoExpandAfterGroupCheck Then
-                        If tNode.Checked AndAlso tNode.FirstNode IsNot Nothing Then
-                            tNode.FirstNode.EnsureVisible()
+                        If eNode.Checked AndAlso eNode.FirstNode IsNot Nothing Then
+                            eNode.FirstNode.EnsureVisible()
 
                         End If
                     End If

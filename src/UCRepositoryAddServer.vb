@@ -73,7 +73,6 @@ Public Class UCRepositoryAddServer
     End Sub
     Private Sub btnSaveAndClose_ButtonClick(sender As Object, e As EventArgs) Handles btnSaveAndClose.ButtonClick
         SaveAndClose()
-        Return
 
     End Sub
 
